@@ -3,7 +3,8 @@ Imports System.Resources
 ''' <summary>
 ''' Supplies exception message text from the framework's own mscorlib string resources, so
 ''' exceptions raised by the collections here carry the same wording as the framework's built-in
-''' ones.
+''' ones. Where the core library has no such resources, the message is Nothing and the
+''' exception carries its type's default text.
 ''' </summary>
 Public Class ExceptionHelper
     ''' <summary>
@@ -167,7 +168,9 @@ Public Class ExceptionHelper
     Public Overloads Shared Function GetExceptionMessage(ByVal resource As ExceptionResource) As String
 
         ' GetType(ResourceManager).Assembly is the assembly holding the core framework types,
-        ' and "mscorlib" is the base name of its string table.
+        ' and "mscorlib" is the base name of its string table. Where that assembly holds no such
+        ' table (Mono), a lookup would end the process, so no message comes back.
+        If GetType(ResourceManager).Assembly.GetManifestResourceInfo("mscorlib.resources") Is Nothing Then Return Nothing
         If ResourceManager Is Nothing Then
             ResourceManager = New ResourceManager("mscorlib", GetType(ResourceManager).Assembly)
         End If
@@ -183,7 +186,8 @@ Public Class ExceptionHelper
     ''' </summary>
     Public Overloads Shared Function GetExceptionMessage(ByVal resouce_string As String) As String
         ' Same lazy creation as the other overload; whichever overload runs first creates the
-        ' shared instance.
+        ' shared instance. No table, no message, as above.
+        If GetType(ResourceManager).Assembly.GetManifestResourceInfo("mscorlib.resources") Is Nothing Then Return Nothing
         If ResourceManager Is Nothing Then
             ResourceManager = New ResourceManager("mscorlib", GetType(ResourceManager).Assembly)
         End If

@@ -105,6 +105,20 @@ Public Partial Class SensorConfigPanel
     Private _AuxOnBrush As SolidBrush = _OutOnBrush
     Private _DetectOnBrush As New SolidBrush(Color.DarkGreen)
 
+    ' Place each LED just right of its right-aligned label.
+    Private Sub SensorConfigPanel_Layout(ByVal sender As Object, ByVal e As LayoutEventArgs)
+        SyncLock Me
+            _Out1Rect = LedBeside(Out1Label)
+            _Out2Rect = LedBeside(Out2Label)
+            _AuxRect = LedBeside(AUXLabel)
+            _DetectRect = LedBeside(DetectLabel)
+        End SyncLock
+    End Sub
+
+    Private Shared Function LedBeside(ByVal l As Label) As Rectangle
+        Return New Rectangle(l.Right + 2, l.Top + 3, l.Height - 6, l.Height - 6)
+    End Function
+
     ' Display a sample on the panel.  Optimized to run fast (only redraw changes)
     ' since this is likely to be called at close to sample speed.
     Public Sub DisplaySample(ByVal s As BelterioSample)

@@ -30,6 +30,12 @@ Public Class SensorGage
     Private _MinPen As Pen
     Private _MaxStamp As DateTime
     Private _MinStamp As DateTime
+    Private _MaxMark As Double = -60
+    Private _MinMark As Double = 90
+    ''' <summary>
+    ''' A max or min mark older than this follows the needle again.
+    ''' </summary>
+    Private Const MarkHoldSeconds As Double = 3
 
     Public Property NetworkDrop() As SensorNetwork.SensorDrop
         Get
@@ -93,6 +99,131 @@ Public Class SensorGage
 
     Private Sub _drop_SampleUpdated(ByVal sender As Object, ByVal e As SensorNetwork.SensorDrop.SampleUpdatedEventArgs) Handles _drop.SampleUpdated
         DisplaySample(e.Sample)
+    End Sub
+
+    ''' <summary>
+    ''' The dial sits in the client area inset by _GagePad, below a strip _GageOffset high that
+    ''' holds the LEDs. Its centre is at the bottom middle, since the needle never goes below
+    ''' horizontal.
+    ''' </summary>
+    Private Sub SensorGage_Layout(ByVal sender As Object, ByVal e As LayoutEventArgs)
+        SyncLock Me
+            _GageRectangle = Rectangle.FromLTRB(_GagePad, _GagePad + _GageOffset, Math.Max(Width - _GagePad, _GagePad + 2), Math.Max(Height - _GagePad, _GagePad + _GageOffset + 1))
+            _GageRadius = Math.Min(_GageRectangle.Width \ 2, _GageRectangle.Height)
+            _GageCenter = New Point(_GageRectangle.Left + _GageRectangle.Width \ 2, _GageRectangle.Bottom)
+            _GageBand = Math.Max(_GageRadius \ 6, 2)
+            _GageInnerRectangle = New Rectangle(_GageCenter.X - _GageRadius + _GageBand, _GageCenter.Y - _GageRadius + _GageBand, 2 * (_GageRadius - _GageBand), 2 * (_GageRadius - _GageBand))
+            _Needle = NeedleVector(_NeedleAngle)
+        End SyncLock
+        Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Angles run clockwise from straight up: 0 is the setpoint. One bar scale away from the
+    ''' setpoint (the setpoint itself where the sensor reports no scale) turns the needle as far
+    ''' as _MinAngle, so a signal of 0 rests there; the needle stops at both ends.
+    ''' </summary>
+    Private Function SignalAngle(ByVal signal As Double) As Double
+        Dim range As Double = Math.Max(If(_BarScale > 0, _BarScale, _SetPoint), 1)
+        Return Math.Max(_MinAngle, Math.Min(_MaxAngle, (signal - _SetPoint) / range * -_MinAngle))
+    End Function
+
+    ' The needle ends inside the band, so erasing it never touches the dial.
+    Private Function NeedleVector(ByVal angle As Double) As Size
+        Dim length As Double = _GageRadius - _GageBand - 3
+        Dim r As Double = angle * Math.PI / 180
+        Return New Size(CInt(Math.Sin(r) * length), CInt(-Math.Cos(r) * length))
+    End Function
+
+    ' A short stroke across the band at the given angle.
+    Private Sub DrawMark(ByVal g As Graphics, ByVal p As Pen, ByVal angle As Double)
+        Dim r As Double = angle * Math.PI / 180
+        Dim inner As New Point(_GageCenter.X + CInt(Math.Sin(r) * (_GageRadius - _GageBand)), _GageCenter.Y - CInt(Math.Cos(r) * (_GageRadius - _GageBand)))
+        Dim outer As New Point(_GageCenter.X + CInt(Math.Sin(r) * _GageRadius), _GageCenter.Y - CInt(Math.Cos(r) * _GageRadius))
+        g.DrawLine(p, outer, inner)
+    End Sub
+
+    ' Ten segments along the band from _MinAngle to _MaxAngle; only the one equal to the
+    ' bargraph value is lit.
+    Private Sub DrawSegment(ByVal g As Graphics, ByVal segment As Integer, ByVal lit As Boolean)
+        If segment < 1 OrElse segment > 10 OrElse _GageBand < 2 Then Return
+        Dim sweep As Single = CSng((_MaxAngle - _MinAngle) / 10)
+        Dim band As New Rectangle(_GageCenter.X - _GageRadius + _GageBand \ 2, _GageCenter.Y - _GageRadius + _GageBand \ 2, 2 * _GageRadius - _GageBand, 2 * _GageRadius - _GageBand)
+        Using p As New Pen(If(lit, Color.YellowGreen, Color.DimGray), _GageBand - 1)
+            g.DrawArc(p, band, CSng(_MinAngle - 90) + sweep * (segment - 1) + 1, sweep - 2)
+        End Using
+    End Sub
+
+    Private Sub DrawLeds(ByVal g As Graphics)
+        g.FillEllipse(If(_OutLed, Brushes.Red, Brushes.Maroon), _GagePad, _GagePad \ 2, _GageOffset - 4, _GageOffset - 4)
+        g.FillEllipse(If(_AlertLed, Brushes.DarkOrange, Brushes.SaddleBrown), Width - _GagePad - _GageOffset + 4, _GagePad \ 2, _GageOffset - 4, _GageOffset - 4)
+    End Sub
+
+    Private Sub SensorGage_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+        If _NeedlePen Is Nothing OrElse _GageRadius <= _GageBand Then Return
+        SyncLock Me
+            Dim g As Graphics = e.Graphics
+            g.SmoothingMode = SmoothingMode.AntiAlias
+            g.DrawArc(Pens.Gray, _GageInnerRectangle, CSng(_MinAngle - 90), CSng(_MaxAngle - _MinAngle))
+            For i As Integer = 1 To 10
+                DrawSegment(g, i, i = _BarVal)
+            Next
+            DrawMark(g, Pens.Black, 0)
+            DrawMark(g, _MaxPen, _MaxMark)
+            DrawMark(g, _MinPen, _MinMark)
+            DrawLeds(g)
+            g.DrawLine(_NeedlePen, _GageCenter, _GageCenter + _Needle)
+        End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' Runs on the thread that polls the sensor: the state is kept whatever happens, and what
+    ''' changed is drawn straight onto the control once it has a window.
+    ''' </summary>
+    Public Sub DisplaySample(ByVal s As BelterioSample)
+        SyncLock Me
+            _Signal = s.Signal
+            Dim angle As Double = SignalAngle(_Signal)
+            Dim oldMax As Double = _MaxMark, oldMin As Double = _MinMark
+            If angle >= _MaxMark OrElse (Now - _MaxStamp).TotalSeconds > MarkHoldSeconds Then
+                _MaxMark = angle
+                _MaxStamp = Now
+            End If
+            If angle <= _MinMark OrElse (Now - _MinStamp).TotalSeconds > MarkHoldSeconds Then
+                _MinMark = angle
+                _MinStamp = Now
+            End If
+            Dim oldNeedle As Size = _Needle, oldBar As Integer = _BarVal
+            Dim ledsChanged As Boolean = _OutLed <> s.Output OrElse _AlertLed <> s.ActionAlert
+            _NeedleAngle = angle
+            _Needle = NeedleVector(angle)
+            _BarVal = s.Bargraph
+            _OutLed = s.Output
+            _AlertLed = s.ActionAlert
+
+            If Not IsHandleCreated OrElse _NeedlePen Is Nothing OrElse _GageRadius <= _GageBand Then Return
+            Using g As Graphics = CreateGraphics()
+                g.SmoothingMode = SmoothingMode.AntiAlias
+                If oldNeedle <> _Needle Then
+                    g.DrawLine(_NeedleErasePen, _GageCenter, _GageCenter + oldNeedle)
+                    g.DrawLine(_NeedlePen, _GageCenter, _GageCenter + _Needle)
+                End If
+                If oldMax <> _MaxMark OrElse oldMin <> _MinMark Then
+                    DrawMark(g, _NeedleErasePen, oldMax)
+                    DrawMark(g, _NeedleErasePen, oldMin)
+                    For i As Integer = 1 To 10
+                        DrawSegment(g, i, i = _BarVal)
+                    Next
+                    DrawMark(g, Pens.Black, 0)
+                    DrawMark(g, _MaxPen, _MaxMark)
+                    DrawMark(g, _MinPen, _MinMark)
+                ElseIf oldBar <> _BarVal Then
+                    DrawSegment(g, oldBar, False)
+                    DrawSegment(g, _BarVal, True)
+                End If
+                If ledsChanged Then DrawLeds(g)
+            End Using
+        End SyncLock
     End Sub
 
     Public Sub New(ByVal parent As Control, ByVal drop As SensorNetwork.SensorDrop)

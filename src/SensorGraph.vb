@@ -51,6 +51,60 @@ Public Class SensorGraph
             Me.duration = duration
         End Sub
     End Class
+    Public Sub New()
+        InitializeComponent()
+        mSamples = New BelterioSampleHistory
+        mSnapshotSamples = New BelterioSampleHistory
+        mThresholds = New Integer() {-1, -1, -1, -1}
+        mSignalMax = 4095
+        mMinimizedSize = New System.Drawing.Size(150, 150)
+        mLayoutScale = New System.Drawing.PointF(1, 1)
+        mStartTime = -1
+        mReplayOffset = ReplayOffsetValue.EndOfData
+        mGraphDuration = 5
+        ' The program has no view menu, so the strips, the sweep and plotting start on.
+        mShowSignal = True
+        mShowBargraph = True
+        mShowOutput = True
+        mShowSweep = True
+        mPlotEnabled = True
+        ' A mid-scale setpoint keeps GraphSignal finite until ResetSettings reads the sensor's.
+        _Setpoint = 2048
+        _MidScale = 512
+    End Sub
+
+    ''' <summary>
+    ''' Lays the strips out for a drawing of the given size. At the control's own size the scale
+    ''' is 1; a larger size, such as a printed page, scales the margins and labels up. The signal
+    ''' strip gets four shares of the height and the bargraph and output strips one each; a
+    ''' hidden strip gets no room.
+    ''' </summary>
+    Protected Overridable Sub LayoutGraph(ByVal size As System.Drawing.Size)
+        ' A minimised control lays out at the size its bitmap falls back to.
+        If size.Width = 0 Or size.Height = 0 Then size = mMinimizedSize
+        If Me.Width > 0 And Me.Height > 0 Then
+            mLayoutScale = New System.Drawing.PointF(CSng(size.Width / Me.Width), CSng(size.Height / Me.Height))
+        End If
+        Dim margin As Integer = CInt(GraphVerticalMargin * mLayoutScale.Y)
+        mPlotAreaRect = Rectangle.FromLTRB(CInt(ScaleLablesWidth * mLayoutScale.X), margin,
+                                           size.Width - CInt(GraphRightPadding * mLayoutScale.X),
+                                           size.Height - CInt(GraphTimeScaleHeight * mLayoutScale.Y))
+        mTimeScaleRect = New Rectangle(mPlotAreaRect.Left, mPlotAreaRect.Bottom, mPlotAreaRect.Width, CInt(GraphTimeScaleHeight * mLayoutScale.Y))
+
+        Dim shares() As Integer = {If(mShowSignal, 4, 0), If(mShowBargraph, 1, 0), If(mShowOutput, 1, 0)}
+        Dim strips As Integer = shares.Count(Function(s) s > 0)
+        Dim unit As Double = (mPlotAreaRect.Height - margin * Math.Max(strips - 1, 0)) / Math.Max(shares.Sum(), 1)
+        Dim rects(2) As Rectangle
+        Dim top As Integer = mPlotAreaRect.Top
+        For i As Integer = 0 To 2
+            ' Hidden strips keep the plot width, which GraphTime reads from the signal strip.
+            rects(i) = New Rectangle(mPlotAreaRect.Left, top, mPlotAreaRect.Width, CInt(unit * shares(i)))
+            If shares(i) > 0 Then top = rects(i).Bottom + margin
+        Next
+        mSignalRect = rects(0)
+        mBargraphRect = rects(1)
+        mOutputRect = rects(2)
+    End Sub
 #Region "Public Interface"
     Public Class GraphColors
         Protected _BackgroundBrush As Brush = Brushes.Black

@@ -131,11 +131,11 @@ Public Class SensorNetwork
         End Function
 
         ''' <summary>
-        ''' Only names starting with "COM" are supported. Anything else throws, and Search treats
-        ''' that as a port to skip.
+        ''' Only names starting with "COM", or "/dev/" as serial ports are named under Mono, are
+        ''' supported. Anything else throws, and Search treats that as a port to skip.
         ''' </summary>
         Public Shared Function Create(ByVal options As BusOptions) As SensorBus
-            If options("PortName").StartsWith("COM") Then
+            If options("PortName").StartsWith("COM") OrElse options("PortName").StartsWith("/dev/") Then
                 Return New SerialBus(options)
                 '-------------------------------------------
             Else

@@ -142,6 +142,50 @@ Partial Public Class SensorPanel
     End Function
 
 
+    ''' <summary>
+    ''' Scales the panel to the image's aspect at the height it is given, then places the brushes,
+    ''' LEDs, label and buttons at their fixed positions on the image, scaled by _BaseScale.
+    ''' </summary>
+    Private Sub SensorPanel_Layout(ByVal sender As Object, ByVal e As LayoutEventArgs)
+
+        ' Nothing is placed until Load has set the image, nor while the panel has no height.
+        If _BaseImage Is Nothing OrElse Me.Height = 0 Then
+            Return
+        End If
+
+        _BaseScale = CSng(Me.Height / _BaseImage.Height)
+        ' Setting the width raises Layout again; that pass finds the same width and stops.
+        Me.Width = CInt(_BaseImage.Width * _BaseScale)
+
+        Dim scaled As New Bitmap(_BaseImage, Me.Size)
+        _BaseBrush = New TextureBrush(scaled)
+        ' The lit copy shows the rear LED on: the image under a red glow.
+        Dim lit As New Bitmap(scaled)
+        Using g As Graphics = Graphics.FromImage(lit)
+            g.FillRectangle(New SolidBrush(Color.FromArgb(140, Color.Red)), 0, 0, lit.Width, lit.Height)
+        End Using
+        _BaseOnBrush = New TextureBrush(lit)
+
+        _IDRect = RectangleMultiply(New Rectangle(2, 6, 77, 24), _BaseScale)
+        _AlertRect = RectangleMultiply(New Rectangle(12, 38, 16, 8), _BaseScale)
+        _OutputRect = RectangleMultiply(New Rectangle(53, 38, 16, 8), _BaseScale)
+        _BarRect = RectangleMultiply(New Rectangle(30, 52, 20, 110), _BaseScale)
+        _UpRect = RectangleMultiply(New Rectangle(28, 171, 24, 24), _BaseScale)
+        _FeatureRect = RectangleMultiply(New Rectangle(34, 211, 12, 12), _BaseScale)
+        _DnRect = RectangleMultiply(New Rectangle(28, 239, 24, 24), _BaseScale)
+        _RearRect = RectangleMultiply(New Rectangle(8, 400, 65, 24), _BaseScale)
+
+        ' Built from points one pixel apart at least, so a tiny panel still gets a brush.
+        _BarBrush = New Drawing2D.LinearGradientBrush(New Point(0, _BarRect.Top), New Point(0, _BarRect.Bottom + 1), Color.FromArgb(0, 40, 0), Color.Black)
+
+        _Up.Bounds = _UpRect
+        _Dn.Bounds = _DnRect
+
+        Me.Invalidate()
+
+    End Sub
+
+
     Protected Overrides Sub OnPaintBackground(ByVal e As System.Windows.Forms.PaintEventArgs)
 
         MyBase.OnPaintBackground(e)

@@ -11,7 +11,7 @@ Public MustInherit Class SensorProtocol
     ''' </summary>
     Public Overridable Function GetMultiple(ByVal id As Byte, ByVal reg As UShort, ByVal count As UShort) As Short()
 
-        Dim ar(count) As Short
+        Dim ar(count - 1) As Short
 
         For i As Integer = 0 To count - 1
             ar(i) = Me.GetSingle(id, reg + i)
