@@ -119,12 +119,13 @@ Public Class SensorGage
     End Sub
 
     ''' <summary>
-    ''' Angles run clockwise from straight up: 0 is the setpoint. One bar scale away from the
-    ''' setpoint (the setpoint itself where the sensor reports no scale) turns the needle as far
-    ''' as _MinAngle, so a signal of 0 rests there; the needle stops at both ends.
+    ''' Angles run clockwise from straight up: 0 is the setpoint. Ten bar scales (the width of the
+    ''' ten-segment bargraph) away from the setpoint turn the needle as far as _MinAngle; where
+    ''' the sensor reports no scale the setpoint itself does, so a signal of 0 rests there. The
+    ''' needle stops at both ends.
     ''' </summary>
     Private Function SignalAngle(ByVal signal As Double) As Double
-        Dim range As Double = Math.Max(If(_BarScale > 0, _BarScale, _SetPoint), 1)
+        Dim range As Double = Math.Max(If(_BarScale > 0, _BarScale * 10, _SetPoint), 1)
         Return Math.Max(_MinAngle, Math.Min(_MaxAngle, (signal - _SetPoint) / range * -_MinAngle))
     End Function
 

@@ -27,7 +27,7 @@ Module SensorStub
             Registers(&H211) = CUShort(address)
             Store(&H300, "007D" & "0014" & "0001")          ' response time, autoset %, hysteresis
             Store(&H500, "044C" & "0384" & "03E8")          ' thresholds A and B, setpoint 1000
-            Store(&H511, "0080")                            ' midscale
+            Store(&H511, "0100")                            ' bar scale / midscale
         End Sub
 
         ' The prefix's address bytes: the two hex digits of the address as ASCII codes.
