@@ -164,7 +164,6 @@ Public Class SensorGage
         If _NeedlePen Is Nothing OrElse _GageRadius <= _GageBand Then Return
         SyncLock Me
             Dim g As Graphics = e.Graphics
-            g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawArc(Pens.Gray, _GageInnerRectangle, CSng(_MinAngle - 90), CSng(_MaxAngle - _MinAngle))
             For i As Integer = 1 To 10
                 DrawSegment(g, i, i = _BarVal)
@@ -204,7 +203,6 @@ Public Class SensorGage
 
             If Not IsHandleCreated OrElse _NeedlePen Is Nothing OrElse _GageRadius <= _GageBand Then Return
             Using g As Graphics = CreateGraphics()
-                g.SmoothingMode = SmoothingMode.AntiAlias
                 If oldNeedle <> _Needle Then
                     g.DrawLine(_NeedleErasePen, _GageCenter, _GageCenter + oldNeedle)
                     g.DrawLine(_NeedlePen, _GageCenter, _GageCenter + _Needle)
