@@ -155,6 +155,16 @@ Public Class SensorGage
         End Using
     End Sub
 
+    ' The bargraph segments, then the setpoint, max and min marks across them.
+    Private Sub DrawBand(ByVal g As Graphics)
+        For i As Integer = 1 To 10
+            DrawSegment(g, i, i = _BarVal)
+        Next
+        DrawMark(g, Pens.Black, 0)
+        DrawMark(g, _MaxPen, _MaxMark)
+        DrawMark(g, _MinPen, _MinMark)
+    End Sub
+
     Private Sub DrawLeds(ByVal g As Graphics)
         g.FillEllipse(If(_OutLed, Brushes.Red, Brushes.Maroon), _GagePad, _GagePad \ 2, _GageOffset - 4, _GageOffset - 4)
         g.FillEllipse(If(_AlertLed, Brushes.DarkOrange, Brushes.SaddleBrown), Width - _GagePad - _GageOffset + 4, _GagePad \ 2, _GageOffset - 4, _GageOffset - 4)
@@ -165,12 +175,7 @@ Public Class SensorGage
         SyncLock Me
             Dim g As Graphics = e.Graphics
             g.DrawArc(Pens.Gray, _GageInnerRectangle, CSng(_MinAngle - 90), CSng(_MaxAngle - _MinAngle))
-            For i As Integer = 1 To 10
-                DrawSegment(g, i, i = _BarVal)
-            Next
-            DrawMark(g, Pens.Black, 0)
-            DrawMark(g, _MaxPen, _MaxMark)
-            DrawMark(g, _MinPen, _MinMark)
+            DrawBand(g)
             DrawLeds(g)
             g.DrawLine(_NeedlePen, _GageCenter, _GageCenter + _Needle)
         End SyncLock
@@ -210,12 +215,7 @@ Public Class SensorGage
                 If oldMax <> _MaxMark OrElse oldMin <> _MinMark Then
                     DrawMark(g, _NeedleErasePen, oldMax)
                     DrawMark(g, _NeedleErasePen, oldMin)
-                    For i As Integer = 1 To 10
-                        DrawSegment(g, i, i = _BarVal)
-                    Next
-                    DrawMark(g, Pens.Black, 0)
-                    DrawMark(g, _MaxPen, _MaxMark)
-                    DrawMark(g, _MinPen, _MinMark)
+                    DrawBand(g)
                 ElseIf oldBar <> _BarVal Then
                     DrawSegment(g, oldBar, False)
                     DrawSegment(g, _BarVal, True)

@@ -134,6 +134,20 @@ Module Line
         Return net
     End Function
 
+    ''' <summary>
+    ''' Searches one address on the line, runs the test on the sensor found, and closes the line.
+    ''' </summary>
+    Public Sub OnSensor(ByVal id As String, ByVal test As Action(Of SensorNetwork.SensorDrop))
+        Ui.Run(Sub()
+                   Dim net = Search(id)
+                   Try
+                       test(net.Drops(0))
+                   Finally
+                       Close(net)
+                   End Try
+               End Sub)
+    End Sub
+
     Public Sub Close(ByVal net As SensorNetwork)
         For Each b As SensorNetwork.SensorBus In net.Buses
             b.Disconnect()

@@ -33,11 +33,8 @@ Public Class NetworkTests
     Public Sub OneTypedAddressFindsOnlyThatSensor()
         Ui.Run(Sub()
                    Dim net = Search("2")
-                   Try
-                       Assert.Equal({2}, net.Drops.Select(Function(d) d.ID))
-                   Finally
-                       Close(net)
-                   End Try
+                   Close(net)
+                   Assert.Equal({2}, net.Drops.Select(Function(d) d.ID))
                End Sub)
     End Sub
 
@@ -72,28 +69,22 @@ Public Class NetworkTests
 
     <Fact>
     Public Sub PolledSampleIsParsedAndAWriteFlagsChangedSettings()
-        Ui.Run(Sub()
-                   Dim net = Search("1")
-                   Try
-                       Dim d = net.Drops(0)
-                       Dim updated As BelterioSample = Nothing
-                       Dim changed As Integer
-                       AddHandler d.SampleUpdated, Sub(s, e) updated = e.Sample
-                       AddHandler d.SettingsChanged, Sub(s, e) changed += 1
-                       d.RequestSample()
-                       changed = 0
-                       Dim sample = d.RequestSample()
-                       Assert.Same(sample, updated)
-                       Assert.InRange(sample.Bargraph, 0, 10)
-                       Assert.InRange(sample.Signal, 1.0, 4095.0)
-                       Assert.Equal(0, changed)
-                       d.Request("w01010001")
-                       Assert.True(d.RequestSample().DeltaSettings)
-                       Assert.Equal(1, changed)
-                   Finally
-                       Close(net)
-                   End Try
-               End Sub)
+        OnSensor("1", Sub(d)
+                          Dim updated As BelterioSample = Nothing
+                          Dim changed As Integer
+                          AddHandler d.SampleUpdated, Sub(s, e) updated = e.Sample
+                          AddHandler d.SettingsChanged, Sub(s, e) changed += 1
+                          d.RequestSample()
+                          changed = 0
+                          Dim sample = d.RequestSample()
+                          Assert.Same(sample, updated)
+                          Assert.InRange(sample.Bargraph, 0, 10)
+                          Assert.InRange(sample.Signal, 1.0, 4095.0)
+                          Assert.Equal(0, changed)
+                          d.Request("w01010001")
+                          Assert.True(d.RequestSample().DeltaSettings)
+                          Assert.Equal(1, changed)
+                      End Sub)
     End Sub
 
     <Fact>

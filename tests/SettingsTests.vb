@@ -3,17 +3,6 @@
 ''' </summary>
 Public Class SettingsTests
 
-    Private Shared Sub OnSensor(ByVal id As String, ByVal test As Action(Of SensorNetwork.SensorDrop))
-        Ui.Run(Sub()
-                   Dim net = Search(id)
-                   Try
-                       test(net.Drops(0))
-                   Finally
-                       Close(net)
-                   End Try
-               End Sub)
-    End Sub
-
     <Fact>
     Public Sub CommunicationsMoveTheSensorToAnAddressWrittenIntoThePrefix()
         OnSensor("5", Sub(d)
