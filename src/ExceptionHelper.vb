@@ -166,7 +166,13 @@ Public Class ExceptionHelper
         Return resouceKey
     End Function
     Public Overloads Shared Function GetExceptionMessage(ByVal resource As ExceptionResource) As String
-
+        Return GetExceptionMessage(GetResourceName(resource))
+    End Function
+    ''' <summary>
+    ''' Looks up any resource name in the same string table, for messages not listed in
+    ''' ExceptionResource. The name must match exactly, including case.
+    ''' </summary>
+    Public Overloads Shared Function GetExceptionMessage(ByVal resouce_string As String) As String
         ' GetType(ResourceManager).Assembly is the assembly holding the core framework types,
         ' and "mscorlib" is the base name of its string table. Where that assembly holds no such
         ' table (Mono), a lookup would end the process, so no message comes back.
@@ -177,21 +183,6 @@ Public Class ExceptionHelper
 
         ' GetString returns Nothing when no resource has the given name, so the message handed
         ' back can be Nothing.
-        Dim Message As String = ResourceManager.GetString(GetResourceName(resource))
-        Return Message
-    End Function
-    ''' <summary>
-    ''' Looks up any resource name in the same string table, for messages not listed in
-    ''' ExceptionResource. The name must match exactly, including case.
-    ''' </summary>
-    Public Overloads Shared Function GetExceptionMessage(ByVal resouce_string As String) As String
-        ' Same lazy creation as the other overload; whichever overload runs first creates the
-        ' shared instance. No table, no message, as above.
-        If GetType(ResourceManager).Assembly.GetManifestResourceInfo("mscorlib.resources") Is Nothing Then Return Nothing
-        If ResourceManager Is Nothing Then
-            ResourceManager = New ResourceManager("mscorlib", GetType(ResourceManager).Assembly)
-        End If
-
         Dim Message As String = ResourceManager.GetString(resouce_string)
         Return Message
     End Function
