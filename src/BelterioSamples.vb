@@ -153,6 +153,7 @@ Public Class BelterioSampleHistory
     ''' 10, 20, 30 with timestamp 25 give 2.
     ''' </summary>
     Public Function FindIndex(ByVal timestamp As Long) As Integer
+        If Me.Count = 0 Then Return -1
         Dim iMin As Integer = 0
         Dim iMax As Integer = Me.Count - 1
         Dim iMid As Integer

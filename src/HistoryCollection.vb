@@ -77,7 +77,7 @@ Public Class HistoryCollection(Of T)
     ''' part from slot 0 after the first part.
     ''' </summary>
     Public Sub CopyTo(ByVal array() As T, ByVal arrayIndex As Integer) Implements ICollection(Of T).CopyTo
-        If _tail > _head Then
+        If _tail >= _head Then
             System.Array.Copy(_items, _head, array, arrayIndex, _tail - _head)
         Else
             System.Array.Copy(_items, _head, array, arrayIndex, _items.Length - _head)
@@ -101,9 +101,9 @@ Public Class HistoryCollection(Of T)
         Dim RetVal(count - 1) As T
         Dim Start As Integer = (_head + index) Mod _items.Length
         Dim Stop_ As Integer = (Start + count) Mod _items.Length
-        ' Stop_ not past Start means the range wraps, e.g. 4 slots, head 3, index 0 and count
-        ' 3 give Start 3 and Stop_ 2: slot 3, then slots 0 and 1.
-        If Stop_ > Start Then
+        ' Stop_ before Start means the range wraps, e.g. 4 slots, head 3, index 0 and count
+        ' 3 give Start 3 and Stop_ 2: slot 3, then slots 0 and 1. Count 0 gives Stop_ = Start.
+        If Stop_ >= Start Then
             Array.Copy(_items, Start, RetVal, 0, Stop_ - Start)
         Else
             Array.Copy(_items, Start, RetVal, 0, _items.Length - Start)

@@ -445,30 +445,30 @@ Public Class MainForm
         Dim SaveFileDialog As New SaveFileDialog
         SaveFileDialog.Filter = "xpc recipe files (*.recipe)|*.recipe|All files (*.*)|*.*"
         If SaveFileDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim Writer As New Xml.XmlTextWriter(SaveFileDialog.FileName, System.Text.Encoding.UTF8)
-            Writer.Formatting = Xml.Formatting.Indented
-            Writer.WriteStartDocument()
-            Writer.WriteStartElement("sensors")
-            For Each Sensor As SensorNetwork.SensorDrop In _SNet.Drops
-                Writer.WriteStartElement("sensor")
-                Writer.WriteAttributeString("id", Sensor.ID.ToString)
+            Using Writer As New Xml.XmlTextWriter(SaveFileDialog.FileName, System.Text.Encoding.UTF8)
+                Writer.Formatting = Xml.Formatting.Indented
+                Writer.WriteStartDocument()
+                Writer.WriteStartElement("sensors")
+                For Each Sensor As SensorNetwork.SensorDrop In _SNet.Drops
+                    Writer.WriteStartElement("sensor")
+                    Writer.WriteAttributeString("id", Sensor.ID.ToString)
 
-                Writer.WriteAttributeString("firm", Sensor.Request("r00200002").Substring(7))
-                ' The reply from the sixth character on is parsed as hex. For example, "1A" is
-                ' saved as 26.
-                Writer.WriteAttributeString("sn", Convert.ToInt32(Sensor.Request("r00240002").Substring(5), 16).ToString)
+                    Writer.WriteAttributeString("firm", Sensor.Request("r00200002").Substring(7))
+                    ' The reply from the sixth character on is parsed as hex. For example, "1A" is
+                    ' saved as 26.
+                    Writer.WriteAttributeString("sn", Convert.ToInt32(Sensor.Request("r00240002").Substring(5), 16).ToString)
 
 
-                Writer.WriteElementString("comm", Sensor.Request("r02000006").Replace("r", "w"))
-                Writer.WriteElementString("config", Sensor.Request("r01000004").Replace("r", "w"))
-                Writer.WriteElementString("recipe", Sensor.Request("r10000030").Replace("r", "w"))
+                    Writer.WriteElementString("comm", Sensor.Request("r02000006").Replace("r", "w"))
+                    Writer.WriteElementString("config", Sensor.Request("r01000004").Replace("r", "w"))
+                    Writer.WriteElementString("recipe", Sensor.Request("r10000030").Replace("r", "w"))
+                    Writer.WriteEndElement()
+
+                Next
+
                 Writer.WriteEndElement()
-
-            Next
-
-            Writer.WriteEndElement()
-            Writer.WriteEndDocument()
-            Writer.Close()
+                Writer.WriteEndDocument()
+            End Using
         End If
     End Sub
 

@@ -76,8 +76,8 @@ Public Class SensorGage
     End Property
 
     Private Sub SensorGage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Click
-        ' NetworkDrop must be set here; Reset then reads the values again after the request.
-        _drop.Request("I")
+        ' Without a drop nothing is requested, as in Reset, which reads the values again.
+        If _drop IsNot Nothing Then _drop.Request("I")
         Reset()
     End Sub
 

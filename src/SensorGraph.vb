@@ -379,10 +379,12 @@ Public Class SensorGraph
             ' the last item is the save state which is if the user pressed zoom
             ' in lieu of
             Dim ZoomHistoryItem = mZoomHistory.Pop
+            Dim SavedCount As Integer = mZoomHistory.Count
             ' When Zoom changes the view it pushes the state it replaces. The second Pop below
-            ' discards that entry so an undo is not itself recorded as a zoom.
+            ' discards that entry so an undo is not itself recorded as a zoom; a Zoom that
+            ' changes nothing pushes none.
             Zoom(ZoomHistoryItem.offset, ZoomHistoryItem.duration)
-            mZoomHistory.Pop()
+            If mZoomHistory.Count > SavedCount Then mZoomHistory.Pop()
             OnZoomUndoChanged(EventArgs.Empty)
         End If
     End Sub
@@ -423,7 +425,7 @@ Public Class SensorGraph
                     If offset <= mSnapshotSamples(0).TimeStamp Then
                         offset = ReplayOffsetValue.StartOfData
                     End If
-                    If offset + duration * 1000000 >= mSnapshotSamples(mSnapshotSamples.Count - 1).TimeStamp Then
+                    If Math.Max(offset, mSnapshotSamples(0).TimeStamp) + duration * 1000000 >= mSnapshotSamples(mSnapshotSamples.Count - 1).TimeStamp Then
                         offset = ReplayOffsetValue.EndOfData
                     End If
             End Select
@@ -459,6 +461,7 @@ Public Class SensorGraph
     Protected Overridable Sub RestartGraph()
         If Not Me.mPlotGraphics Is Nothing Then Me.mPlotGraphics.Dispose()
         Me.mPlotGraphics = Nothing
+        If Not Me.mPlotImage Is Nothing Then Me.mPlotImage.Dispose()
         Me.mPlotImage = Nothing
         Me.mStartTime = -1
         Me.Refresh()

@@ -59,26 +59,35 @@ Public Class SensorNetwork
             If My.Settings.DebugLog Then My.Application.Log.WriteEntry("Scanning:" & opt("PortName"))
         Catch e As Exception
             If My.Settings.DebugLog Then My.Application.Log.WriteEntry("Skipping:" & opt("PortName") & " Reason:" & e.ToString)
+            If prev_bus IsNot Nothing Then prev_bus.Connect()
             Exit Sub
         End Try
         '-------------------------------------------
         If bus.BusOptions("UseFastBaudRate") = "True" Then
-            'Use the Fast Baud Rate to initiate Bus
-            bus.BusOptions("UseFastBaudRate") = False
-            bus.Reset()
-            bus.Search(uid)
-            '-------------------------------------------
-            For Each drop In bus.Drops
-                ' Sent while the port is still at the normal baud, because the devices only
-                ' understand it at their current speed.
-                drop.Request(bus.BusOptions("FastBaudCommand"))
-            Next
-            ' Search appends to Drops, so without this clear every device would be listed twice.
-            bus.Drops.Clear()
-            '-------------------------------------------
-            bus.BusOptions("UseFastBaudRate") = True
-            bus.Reset()
-            '-------------------------------------------
+            Try
+                'Use the Fast Baud Rate to initiate Bus
+                bus.BusOptions("UseFastBaudRate") = False
+                bus.Reset()
+                bus.Search(uid)
+                '-------------------------------------------
+                For Each drop In bus.Drops
+                    ' Sent while the port is still at the normal baud, because the devices only
+                    ' understand it at their current speed.
+                    drop.Request(bus.BusOptions("FastBaudCommand"))
+                Next
+                ' Search appends to Drops, so without this clear every device would be listed twice.
+                bus.Drops.Clear()
+                '-------------------------------------------
+                bus.BusOptions("UseFastBaudRate") = True
+                bus.Reset()
+                '-------------------------------------------
+            Catch e As Exception
+                ' A device that does not take the fast baud skips this port, as a port that fails
+                ' to open does.
+                bus.Disconnect()
+                If prev_bus IsNot Nothing Then prev_bus.Connect()
+                Exit Sub
+            End Try
         End If
         bus.Search(uid)
         If bus.Drops.Count > 0 Then
@@ -308,7 +317,7 @@ Public Class SensorNetwork
             Dim pre = GetPrefix(id)
             Dim r_str As String = ""
             SyncLock _PortLock
-                _Port.NewLine = vbCrLf
+                _Port.NewLine = _options("Postfix")
                 _Port.WriteLine(pre & message)
                 r_str = _Port.ReadLine()
                 ' A negative idle means sleep for that many ms and then send FastBaudCommand again
@@ -356,8 +365,8 @@ Public Class SensorNetwork
                 ' http://bytes.com/topic/c-sharp/answers/150431-high-performance-timing-built-c-get-time-microseconds-1-10-usec-resolution#post588678
                 r_str = _Port.ReadLine()
             End SyncLock
-            ' The pattern is not anchored, so it can match anywhere in the line.
-            If mRegex.IsMatch(r_str) Then
+            ' The line must begin with this device's prefix and the sample's register.
+            If r_str.StartsWith(pre & "r00D0") AndAlso mRegex.IsMatch(r_str) Then
                 Return New BelterioSample(timestamp, r_str.Substring(pre.Length))
             Else
                 Throw New ApplicationException("Invalid Message Received:" & r_str)

@@ -92,6 +92,7 @@ Partial Public Class SensorPanel
                 ' Gives labels such as "COM3 - 12".
                 _ID = _drop.Bus.PortName & " - " & _drop.ID
             End If
+            Invalidate()
         End Set
     End Property
 
@@ -278,8 +279,8 @@ Partial Public Class SensorPanel
             ' Bargraph
             If _BarVal <> s.Bargraph Then
 
-                ' Delete Value
-                g.FillRectangle(_BarBrush, _BarRect.Left + 1, _BarRect.Bottom - CInt(_BarRect.Height / 10 * _BarVal) + 1, _BarRect.Width - 2, CInt(_BarRect.Height / 10) - 2)
+                ' Delete Value. As in Paint, a value of 0 or above 10 has no segment.
+                If _BarVal >= 1 And _BarVal <= 10 Then g.FillRectangle(_BarBrush, _BarRect.Left + 1, _BarRect.Bottom - CInt(_BarRect.Height / 10 * _BarVal) + 1, _BarRect.Width - 2, CInt(_BarRect.Height / 10) - 2)
 
                 ' The old segment is erased before this assignment because the erase uses the
                 ' previous value. It uses the same rounding as Paint, so it covers the same
@@ -287,7 +288,7 @@ Partial Public Class SensorPanel
                 _BarVal = s.Bargraph
 
                 ' Draw New Value
-                g.FillRectangle(_BarValBrush, _BarRect.Left + 1, _BarRect.Bottom - CInt(_BarRect.Height / 10 * _BarVal) + 1, _BarRect.Width - 2, CInt(_BarRect.Height / 10) - 2)
+                If _BarVal >= 1 And _BarVal <= 10 Then g.FillRectangle(_BarValBrush, _BarRect.Left + 1, _BarRect.Bottom - CInt(_BarRect.Height / 10 * _BarVal) + 1, _BarRect.Width - 2, CInt(_BarRect.Height / 10) - 2)
 
             End If
 

@@ -32,6 +32,9 @@ Public Class HistoryTests
         Assert.Equal({0, 2, 3, 4}, copied)
         ' A copy made after the wrap holds the same items.
         Assert.Equal({2, 3, 4}, New HistoryCollection(Of Integer)(h).ToArray())
+        ' An empty range, and a copy of an empty ring, hold nothing.
+        Assert.Empty(h.GetRange(1, 0))
+        Ring(3).CopyTo(New Integer() {}, 0)
     End Sub
 
     <Fact>
@@ -57,6 +60,9 @@ Public Class HistoryTests
         Assert.Equal(1, h.FindIndex(19))
         Assert.Equal(-1, h.FindIndex(31))
         Assert.Equal(-1, h.FindIndex(-1))
+        ' An empty history has no span: no index and no range.
+        Assert.Equal(-1, Timed().FindIndex(0))
+        Assert.Null(Timed().GetTimestampRange(0, 1))
     End Sub
 
     <Fact>

@@ -68,6 +68,55 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
+    Public Sub RescanThatCannotOpenItsBusKeepsTheWorkingOne()
+        Ui.Run(Sub()
+                   Dim net = Search("1")
+                   Try
+                       ' No baud rate chosen: the new bus cannot open.
+                       Dim dialog As New SensorConnectForm
+                       dialog.Reset()
+                       dialog.PortNameComboBox.SelectedItem = Port
+                       dialog.BaudRateComboBox.SelectedIndex = -1
+                       net.Search(dialog.SelectedBusOptions, "1")
+                       Assert.StartsWith("F", net.Drops(0).Request("F"))
+                       ' With overspeed it opens at the fast rate and fails on going back.
+                       dialog.MaxRateCheckBox.Checked = True
+                       net.Search(dialog.SelectedBusOptions, "1")
+                       Assert.StartsWith("F", net.Drops(0).Request("F"))
+                   Finally
+                       Close(net)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SensorWithACarriageReturnPostfixIsFoundWithThatPostfix()
+        Ui.Run(Sub()
+                   Dim first = Search("1")
+                   first.Drops(0).Request("w0204000D")
+                   Close(first)
+                   Dim cr = Options()
+                   cr("Postfix") = vbCr
+                   Dim net As New SensorNetwork
+                   Try
+                       net.Search(cr, "1")
+                       Assert.Equal({1}, net.Drops.Select(Function(d) d.ID))
+                       Assert.InRange(net.Drops(0).RequestSample().Signal, 1.0, 4095.0)
+                   Finally
+                       Close(net)
+                       ' Back to CR LF, answered or not.
+                       Dim bus = SensorNetwork.SensorBus.Create(cr)
+                       bus.Connect()
+                       Try
+                           Call New SensorNetwork.SensorDrop(bus, 1).Request("w02040D0A")
+                       Catch ex As TimeoutException
+                       End Try
+                       bus.Disconnect()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PolledSampleIsParsedAndAWriteFlagsChangedSettings()
         OnSensor("1", Sub(d)
                           Dim updated As BelterioSample = Nothing

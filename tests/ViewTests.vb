@@ -182,6 +182,11 @@ Public Class GraphTests
                     graph.ZoomUndo()
                     Assert.Equal({3000000L, 1L}, {graph.ReplayOffset, CLng(graph.GraphDuration)})
                     Assert.Equal(3000000L, graph.PlotStart)
+                    ' Live, an undo that changes nothing takes its own entry only.
+                    graph.Zoom(4000000, 1)
+                    graph.Paused = False
+                    graph.ZoomUndo()
+                    Assert.Equal(2, graph.ZoomUndoCount)
                     graph.GraphReset()
                     Assert.Equal(0, graph.Samples.Count)
                 End Sub)

@@ -48,6 +48,12 @@ Module SensorStub
             Return v
         End Function
 
+        ' The line ending of its answers, from its postfix register (0D0A is CR LF, 000D is CR).
+        Public Function Postfix() As String
+            Dim word As UShort = Read(&H204)
+            Return If(word >> 8 = 0, "", ChrW(word >> 8)) & ChrW(word And &HFF)
+        End Function
+
         Public ReadOnly Property SetPoint() As Integer
             Get
                 Return Read(&H502)
@@ -152,13 +158,15 @@ Module SensorStub
 
     ''' <summary>
     ''' Finds the sensor a request is for by its prefix (":##", "##_", or "^" for a line of one
-    ''' sensor) and gives the whole reply line, or Nothing where no sensor answers.
+    ''' sensor) and gives the whole reply line, ended by the postfix that the sensor had when the
+    ''' request came, or Nothing where no sensor answers.
     ''' </summary>
     Function Reply(ByVal request As String) As String
         If request.StartsWith("^") Then
             For Each s As Sensor In Sensors.Values
+                Dim lineEnd As String = s.Postfix()
                 Dim a As String = Answer(s, request.Substring(1))
-                Return If(a Is Nothing, Nothing, "^" & a)
+                Return If(a Is Nothing, Nothing, "^" & a & lineEnd)
             Next
             Return Nothing
         End If
@@ -169,8 +177,9 @@ Module SensorStub
         If Not Integer.TryParse(digits, Globalization.NumberStyles.HexNumber, Nothing, address) Then Return Nothing
         Dim sensor As Sensor = Nothing
         If Not Sensors.TryGetValue(address, sensor) Then Return Nothing
+        Dim ending As String = sensor.Postfix()
         Dim answerText As String = Answer(sensor, request.Substring(3))
-        Return If(answerText Is Nothing, Nothing, prefix & answerText)
+        Return If(answerText Is Nothing, Nothing, prefix & answerText & ending)
     End Function
 
     Sub Main(ByVal args As String())
@@ -196,7 +205,7 @@ Module SensorStub
             End Try
             line.Clear()
             If r IsNot Nothing Then
-                Dim bytes As Byte() = Encoding.ASCII.GetBytes(r & vbCrLf)
+                Dim bytes As Byte() = Encoding.ASCII.GetBytes(r)
                 output.Write(bytes, 0, bytes.Length)
                 output.Flush()
             End If
