@@ -1,6 +1,6 @@
 ''' <summary>
-''' The detail view's settings dialogs (jobs 11 to 17), each opened by its button as the config
-''' panel opens it, on sensor 5.
+''' The detail view's settings dialogs, each opened by its button as the config panel opens it,
+''' on sensor 5.
 ''' </summary>
 Public Class DialogTests
 
@@ -150,7 +150,7 @@ Public Class DialogTests
 End Class
 
 ''' <summary>
-''' SensorGage (job 22) on a form of the test's, since the program places none.
+''' SensorGage on a form of the test's, since the program places none.
 ''' </summary>
 Public Class GageTests
 

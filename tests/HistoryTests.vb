@@ -1,5 +1,5 @@
 ''' <summary>
-''' The sample history (job 23), the sample format and SensorProtocol (job 24).
+''' The sample history, the sample format and SensorProtocol.
 ''' </summary>
 Public Class HistoryTests
 

@@ -1,6 +1,5 @@
 ''' <summary>
-''' Connect and search (jobs 2 and 3), polling (job 4), recipes (jobs 18 and 19) and the debug
-''' log (job 21), over the sensor stand-in.
+''' Connect and search, polling, recipes and the debug log, over the sensor stand-in.
 ''' </summary>
 Public Class NetworkTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The start (job 1), the panel size rule (job 6) and the help file (job 20).
+''' The start, the panel size rule and the help file.
 ''' </summary>
 Public Class StartTests
 

@@ -1,6 +1,5 @@
 ''' <summary>
-''' The sensor panels (jobs 4 to 6), the detail view (jobs 7 and 10) and the graph (jobs 8
-''' and 9), as MainForm joins them.
+''' The sensor panels, the detail view and the graph, as MainForm joins them.
 ''' </summary>
 Public Class ViewTests
 
