@@ -277,8 +277,7 @@ Public Class SensorGraph
                 If (Me.mPlotImage Is Nothing) Then
                     ' Bitmap rejects a zero width or height, so a minimised control falls back to
                     ' mMinimizedSize.
-                    If (((Me.Width = 0) _
-                                    Or (Me.Height = 0))) Then
+                    If Me.Width = 0 Or Me.Height = 0 Then
                         Me.mPlotImage = New Bitmap(Me.mMinimizedSize.Width, Me.mMinimizedSize.Height)
                     Else
                         Me.mPlotImage = New Bitmap(Me.Width, Me.Height)
@@ -417,7 +416,7 @@ Public Class SensorGraph
                     ' clip offset
                     If offset = mReplayOffset And duration <> mGraphDuration Then
                         ' scale the offset to the new duartion to maintain center
-                        offset += (mGraphDuration - duration) * 1000000 / 2.0
+                        offset += (mGraphDuration - duration) * BelterioSample.TimeStampPerSecond / 2.0
                     End If
                     ' Offsets at or before the first sample collapse to StartOfData. A window that
                     ' reaches the last sample collapses to EndOfData, and because this check runs
@@ -425,7 +424,7 @@ Public Class SensorGraph
                     If offset <= mSnapshotSamples(0).TimeStamp Then
                         offset = ReplayOffsetValue.StartOfData
                     End If
-                    If Math.Max(offset, mSnapshotSamples(0).TimeStamp) + duration * 1000000 >= mSnapshotSamples(mSnapshotSamples.Count - 1).TimeStamp Then
+                    If Math.Max(offset, mSnapshotSamples(0).TimeStamp) + duration * BelterioSample.TimeStampPerSecond >= mSnapshotSamples(mSnapshotSamples.Count - 1).TimeStamp Then
                         offset = ReplayOffsetValue.EndOfData
                     End If
             End Select
@@ -654,25 +653,25 @@ Public Class SensorGraph
             g.FillRectangle(
                 _Colors.BackgroundBrush,
                 mSignalRect.X,
-                mSignalRect.Y - CInt((2.0F * mLayoutScale.Y)),
+                mSignalRect.Y - CInt(GraphVerticalPadding * mLayoutScale.Y),
                 mSignalRect.Width + 1,
-                mSignalRect.Height + CInt(2.0F * mLayoutScale.Y * 2))
+                mSignalRect.Height + CInt(GraphVerticalPadding * mLayoutScale.Y * 2))
         End If
         If mShowBargraph Then
             g.FillRectangle(
                 _Colors.BackgroundBrush,
                 mBargraphRect.X,
-                mBargraphRect.Y - CInt((2.0F * mLayoutScale.Y)),
+                mBargraphRect.Y - CInt(GraphVerticalPadding * mLayoutScale.Y),
                 mBargraphRect.Width + 1,
-                mBargraphRect.Height + CInt(2.0F * mLayoutScale.Y * 2))
+                mBargraphRect.Height + CInt(GraphVerticalPadding * mLayoutScale.Y * 2))
         End If
         If mShowOutput Then
             g.FillRectangle(
                 _Colors.BackgroundBrush,
                 mOutputRect.X,
-                mOutputRect.Y - CInt((2.0F * mLayoutScale.Y)),
+                mOutputRect.Y - CInt(GraphVerticalPadding * mLayoutScale.Y),
                 mOutputRect.Width + 1,
-                mOutputRect.Height + CInt(2.0F * mLayoutScale.Y * 2))
+                mOutputRect.Height + CInt(GraphVerticalPadding * mLayoutScale.Y * 2))
         End If
 
         PaintTickMarksAndLables(g)
@@ -709,7 +708,7 @@ Public Class SensorGraph
                 If v <= 4095 Then ' can be less than zero when we start the 400% display less than null and moving up.
                     ' A zero-height rectangle with centred LineAlignment centres the label
                     ' vertically on the tick's y position.
-                    x = New Rectangle(0, GraphSignal(v), CInt(40.0F * Me.mLayoutScale.X), 0)
+                    x = New Rectangle(0, GraphSignal(v), CInt(ScaleLablesWidth * Me.mLayoutScale.X), 0)
                     g.DrawString(sv.ToString + "-", Me.Font, Me._Colors.TextBrush, x, f)
                 End If
             Next
@@ -717,19 +716,19 @@ Public Class SensorGraph
         If Me.mShowBargraph Then
             For BargraphValue As Integer = 0 To 10 Step 2
                 ' signal relative to setpoint
-                x = New Rectangle(0, GraphBargraph(BargraphValue), CInt(40.0F * Me.mLayoutScale.X), 0)
+                x = New Rectangle(0, GraphBargraph(BargraphValue), CInt(ScaleLablesWidth * Me.mLayoutScale.X), 0)
                 g.DrawString(BargraphValue.ToString + "-", Me.Font, Me._Colors.TextBrush, x, f)
             Next
         End If
 
         If Me.mShowOutput Then
             ' draw output/detect hashes
-            x = New Rectangle(0, GraphOutput(True), CInt(40.0F * Me.mLayoutScale.X), 0)
+            x = New Rectangle(0, GraphOutput(True), CInt(ScaleLablesWidth * Me.mLayoutScale.X), 0)
             g.DrawString("1-", Me.Font, Me._Colors.TextBrush, x, f)
-            x = New Rectangle(0, GraphOutput(False), CInt(40.0F * Me.mLayoutScale.X), 0)
+            x = New Rectangle(0, GraphOutput(False), CInt(ScaleLablesWidth * Me.mLayoutScale.X), 0)
             g.DrawString("0-", Me.Font, Me._Colors.TextBrush, x, f)
             If Me.mShowDetect Then
-                x = New Rectangle(0, GraphDetect(True), CInt(40.0F * Me.mLayoutScale.X), 0)
+                x = New Rectangle(0, GraphDetect(True), CInt(ScaleLablesWidth * Me.mLayoutScale.X), 0)
                 g.DrawString("-", Me.Font, Me._Colors.TextBrush, x, f)
             End If
         End If
@@ -787,7 +786,7 @@ Public Class SensorGraph
         ' Timestamps are in millionths of a second and durations in seconds. Example: 2,500,000
         ' after start, with a 5 s window, a 400 px rect and left 40, gives x = 2.5 / 5 * 400 + 40
         ' = 240.
-        Return ((TimeStamp - mStartTime) / 1000000 / mGraphDuration * mSignalRect.Width) + mSignalRect.Left
+        Return ((TimeStamp - mStartTime) / BelterioSample.TimeStampPerSecond / mGraphDuration * mSignalRect.Width) + mSignalRect.Left
     End Function
 
     Protected Function GraphTimeScale(ByVal ScaleTime As Double) As Integer
@@ -940,7 +939,7 @@ Public Class SensorGraph
             If (Me.mTriggered) Then
                 ' If we are in triggered mode, wait for another falling edge
                 ' triggered on this beam
-                If (((mLastSample.Output) And (Not sample.Output))) Then
+                If mLastSample.Output And Not sample.Output Then
                     ' But don't sample the laser pulse
                     mStartTime = sample.TimeStamp
                 End If
@@ -953,11 +952,11 @@ Public Class SensorGraph
 
         Dim g As System.Drawing.Graphics = PlotGraphics
 
-        Dim gui2 As Graphics
-        ' Each segment is drawn twice: straight to the screen through gui2 for immediate display,
-        ' and into the cached bitmap g so Paint can restore it later. Both draws must be kept in
-        ' step.
-        gui2 = Me.CreateGraphics
+        Dim ScreenGraphics As Graphics
+        ' Each segment is drawn twice: straight to the screen through ScreenGraphics for immediate
+        ' display, and into the cached bitmap g so Paint can restore it later. Both draws must be
+        ' kept in step.
+        ScreenGraphics = Me.CreateGraphics
         Dim LastX, NowX, LastY, NowY As Integer, LastA, LastB As Double
         ' plot signal from last to new sample time, note samples are
         ' assumed to have the same time interval
@@ -997,7 +996,7 @@ Public Class SensorGraph
                 'clear previous line plus 1 pixel. - we don;t clear the whole
                 'graph rect as it is way too slow, but need to ensure that we 
                 ' erase the previous sweep marker
-                gui2.FillRectangle(
+                ScreenGraphics.FillRectangle(
                     _Colors.BackgroundBrush,
                     (LastX + 1),
                     mSignalRect.Top,
@@ -1013,7 +1012,7 @@ Public Class SensorGraph
                 ' that pixel would fall outside the rect.
                 If ((Me.mShowSweep) AndAlso ((NowX + 1) <= mSignalRect.Right)) Then
                     ' Shift mark right on
-                    gui2.DrawLine(_Colors.SweepPen, (NowX + 1), mSignalRect.Top, (NowX + 1), mSignalRect.Bottom)
+                    ScreenGraphics.DrawLine(_Colors.SweepPen, (NowX + 1), mSignalRect.Top, (NowX + 1), mSignalRect.Bottom)
                     g.DrawLine(_Colors.SweepPen, (NowX + 1), mSignalRect.Top, (NowX + 1), mSignalRect.Bottom)
                 End If
             End If
@@ -1028,11 +1027,11 @@ Public Class SensorGraph
                     NowY = GraphSignal(mThresholds(t))
                     If LastY >= Me.mPlotAreaRect.Top And NowY >= Me.mPlotAreaRect.Top Then
                         If (NowX <> LastX) Then
-                            gui2.DrawLine(_Colors.ThresholdPen(t), LastX, LastY, NowX, LastY)
+                            ScreenGraphics.DrawLine(_Colors.ThresholdPen(t), LastX, LastY, NowX, LastY)
                             g.DrawLine(_Colors.ThresholdPen(t), LastX, LastY, NowX, LastY)
                         End If
                         If (NowY <> LastY) Then
-                            gui2.DrawLine(_Colors.ThresholdPen(t), NowX, LastY, NowX, NowY)
+                            ScreenGraphics.DrawLine(_Colors.ThresholdPen(t), NowX, LastY, NowX, NowY)
                             g.DrawLine(_Colors.ThresholdPen(t), NowX, LastY, NowX, NowY)
                         End If
                     End If
@@ -1045,16 +1044,16 @@ Public Class SensorGraph
             Select Case Me._DrawMode
                 Case DrawModes.Stepwise
                     If (NowX <> LastX) Then
-                        gui2.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, LastY)
+                        ScreenGraphics.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, LastY)
                         g.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, LastY)
                     End If
                     If NowY <> LastY Then
-                        gui2.DrawLine(_Colors.SignalPen, NowX, LastY, NowX, NowY)
+                        ScreenGraphics.DrawLine(_Colors.SignalPen, NowX, LastY, NowX, NowY)
                         g.DrawLine(_Colors.SignalPen, NowX, LastY, NowX, NowY)
                     End If
                 Case DrawModes.Linear
                     If (NowX <> LastX) Or (NowY <> LastY) Then
-                        gui2.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, NowY)
+                        ScreenGraphics.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, NowY)
                         g.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, NowY)
                     End If
 
@@ -1062,7 +1061,7 @@ Public Class SensorGraph
                     If (NowX <> LastX) Or (NowY <> LastY) Then
                         ' Dot mode draws a 2-pixel diagonal stroke, because DrawLine between
                         ' identical points may draw nothing.
-                        gui2.DrawLine(_Colors.SignalPen, NowX, NowY, NowX + 1, NowY + 1)
+                        ScreenGraphics.DrawLine(_Colors.SignalPen, NowX, NowY, NowX + 1, NowY + 1)
                         g.DrawLine(_Colors.SignalPen, NowX, NowY, NowX + 1, NowY + 1)
                     End If
 
@@ -1072,22 +1071,22 @@ Public Class SensorGraph
         If Me.mShowBargraph Then
             If (NowX <> LastX) Then
                 ' Shift mark right on
-                gui2.FillRectangle(_Colors.BackgroundBrush, (LastX + 1), mBargraphRect.Top, (NowX - LastX), mBargraphRect.Height + 1)
+                ScreenGraphics.FillRectangle(_Colors.BackgroundBrush, (LastX + 1), mBargraphRect.Top, (NowX - LastX), mBargraphRect.Height + 1)
                 g.FillRectangle(_Colors.BackgroundBrush, (LastX + 1), mBargraphRect.Top, (NowX - LastX), mBargraphRect.Height + 1)
                 If ((Me.mShowSweep) AndAlso ((NowX + 1) <= mBargraphRect.Right)) Then
                     ' Shift mark right on
-                    gui2.DrawLine(_Colors.SweepPen, (NowX + 1), mBargraphRect.Top, (NowX + 1), mBargraphRect.Bottom)
+                    ScreenGraphics.DrawLine(_Colors.SweepPen, (NowX + 1), mBargraphRect.Top, (NowX + 1), mBargraphRect.Bottom)
                     g.DrawLine(_Colors.SweepPen, (NowX + 1), mBargraphRect.Top, (NowX + 1), mBargraphRect.Bottom)
                 End If
             End If
             LastY = GraphBargraph(mLastSample.Bargraph)
             NowY = GraphBargraph(sample.Bargraph)
             If (NowX <> LastX) Then
-                gui2.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, LastY)
+                ScreenGraphics.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, LastY)
                 g.DrawLine(_Colors.SignalPen, LastX, LastY, NowX, LastY)
             End If
             If NowY <> LastY Then
-                gui2.DrawLine(_Colors.SignalPen, NowX, LastY, NowX, NowY)
+                ScreenGraphics.DrawLine(_Colors.SignalPen, NowX, LastY, NowX, NowY)
                 g.DrawLine(_Colors.SignalPen, NowX, LastY, NowX, NowY)
             End If
         End If
@@ -1096,11 +1095,11 @@ Public Class SensorGraph
             If (NowX <> LastX) Then
 
                 ' Shift mark right on
-                gui2.FillRectangle(_Colors.BackgroundBrush, (LastX + 1), mOutputRect.Top, (NowX - LastX), mOutputRect.Height + 1)
+                ScreenGraphics.FillRectangle(_Colors.BackgroundBrush, (LastX + 1), mOutputRect.Top, (NowX - LastX), mOutputRect.Height + 1)
                 g.FillRectangle(_Colors.BackgroundBrush, (LastX + 1), mOutputRect.Top, (NowX - LastX), mOutputRect.Height + 1)
                 If ((Me.mShowSweep) AndAlso ((NowX + 1) <= mOutputRect.Right)) Then
                     ' Shift mark right on
-                    gui2.DrawLine(_Colors.SweepPen, (NowX + 1), mOutputRect.Top, (NowX + 1), mOutputRect.Bottom)
+                    ScreenGraphics.DrawLine(_Colors.SweepPen, (NowX + 1), mOutputRect.Top, (NowX + 1), mOutputRect.Bottom)
                     g.DrawLine(_Colors.SweepPen, (NowX + 1), mOutputRect.Top, (NowX + 1), mOutputRect.Bottom)
                 End If
             End If
@@ -1109,22 +1108,22 @@ Public Class SensorGraph
                 LastY = GraphDetect(mLastSample.Detect)
                 NowY = GraphDetect(sample.Detect)
                 If (NowX <> LastX) Then
-                    gui2.DrawLine(_Colors.DetectPen, LastX, LastY, NowX, LastY)
+                    ScreenGraphics.DrawLine(_Colors.DetectPen, LastX, LastY, NowX, LastY)
                     g.DrawLine(_Colors.DetectPen, LastX, LastY, NowX, LastY)
                 End If
                 If NowY <> LastY Then
-                    gui2.DrawLine(_Colors.DetectPen, NowX, LastY, NowX, NowY)
+                    ScreenGraphics.DrawLine(_Colors.DetectPen, NowX, LastY, NowX, NowY)
                     g.DrawLine(_Colors.DetectPen, NowX, LastY, NowX, NowY)
                 End If
             End If
             LastY = GraphOutput(mLastSample.Output)
             NowY = GraphOutput(sample.Output)
             If (NowX <> LastX) Then
-                gui2.DrawLine(_Colors.OutputPen, LastX, LastY, NowX, LastY)
+                ScreenGraphics.DrawLine(_Colors.OutputPen, LastX, LastY, NowX, LastY)
                 g.DrawLine(_Colors.OutputPen, LastX, LastY, NowX, LastY)
             End If
             If NowY <> LastY Then
-                gui2.DrawLine(_Colors.OutputPen, NowX, LastY, NowX, NowY)
+                ScreenGraphics.DrawLine(_Colors.OutputPen, NowX, LastY, NowX, NowY)
                 g.DrawLine(_Colors.OutputPen, NowX, LastY, NowX, NowY)
             End If
         End If
@@ -1136,15 +1135,15 @@ Public Class SensorGraph
             ' Clears the leftmost column of each visible strip before the next window starts
             ' drawing there.
             If Me.mShowSignal Then
-                gui2.FillRectangle(_Colors.BackgroundBrush, mSignalRect.Left, mSignalRect.Top, 1, mSignalRect.Height + 1)
+                ScreenGraphics.FillRectangle(_Colors.BackgroundBrush, mSignalRect.Left, mSignalRect.Top, 1, mSignalRect.Height + 1)
                 g.FillRectangle(_Colors.BackgroundBrush, mSignalRect.Left, mSignalRect.Top, 1, mSignalRect.Height + 1)
             End If
             If Me.mShowBargraph Then
-                gui2.FillRectangle(_Colors.BackgroundBrush, mBargraphRect.Left, mBargraphRect.Top, 1, mBargraphRect.Height + 1)
+                ScreenGraphics.FillRectangle(_Colors.BackgroundBrush, mBargraphRect.Left, mBargraphRect.Top, 1, mBargraphRect.Height + 1)
                 g.FillRectangle(_Colors.BackgroundBrush, mBargraphRect.Left, mBargraphRect.Top, 1, mBargraphRect.Height + 1)
             End If
             If Me.mShowOutput Then
-                gui2.FillRectangle(_Colors.BackgroundBrush, mOutputRect.Left, mOutputRect.Top, 1, mOutputRect.Height + 1)
+                ScreenGraphics.FillRectangle(_Colors.BackgroundBrush, mOutputRect.Left, mOutputRect.Top, 1, mOutputRect.Height + 1)
                 g.FillRectangle(_Colors.BackgroundBrush, mOutputRect.Left, mOutputRect.Top, 1, mOutputRect.Height + 1)
             End If
             ' In triggered mode each sweep covers one window and then waits for the next falling
@@ -1156,7 +1155,7 @@ Public Class SensorGraph
                 ' Wrap to the next window. If the sample is still past the right edge (a gap
                 ' longer than one window), restart at the sample itself. Otherwise the last sample
                 ' is re-stamped at the new start so the next segment begins at the left edge.
-                mStartTime = mStartTime + (mGraphDuration * 1000000)
+                mStartTime = mStartTime + (mGraphDuration * BelterioSample.TimeStampPerSecond)
                 If (GraphTime(sample.TimeStamp) > mSignalRect.Right) Then
                     mStartTime = sample.TimeStamp
                     mLastSample = sample
@@ -1171,7 +1170,7 @@ Public Class SensorGraph
             ControlPaint.DrawReversibleFrame(Me.mSelectedArea, Me.BackColor, SelectedAreaStyle)
         End If
 
-        gui2.Dispose()
+        ScreenGraphics.Dispose()
     End Sub
     ''' <summary>
     ''' Used for replay into a given Graphics, normally the cached bitmap. It ignores triggering and
@@ -1281,7 +1280,7 @@ Public Class SensorGraph
         ' the sweep line.  Crear this here instead of feathering the
         ' collection with NAN data.
         If (ReplotCurrentWindow) Then
-            mStartTime = mStartTime + (mGraphDuration * 1000000)
+            mStartTime = mStartTime + (mGraphDuration * BelterioSample.TimeStampPerSecond)
             If (GraphTime(sample.TimeStamp) > mSignalRect.Right) Then
                 mStartTime = sample.TimeStamp
                 mLastSample = sample
