@@ -183,7 +183,6 @@ Public Class ExceptionHelper
 
         ' GetString returns Nothing when no resource has the given name, so the message handed
         ' back can be Nothing.
-        Dim Message As String = ResourceManager.GetString(resouce_string)
-        Return Message
+        Return ResourceManager.GetString(resouce_string)
     End Function
 End Class

@@ -125,7 +125,6 @@ Public Partial Class SensorConfigPanel
         ' Static locals persist across calls. lastTime starts 100 ms back so the first sample
         ' updates the labels at once.
         Static lastSignal As Double = 0, lastTime As Date = Now.AddMilliseconds(-100)
-        Dim x As Graphics
 
         ' first update signal label
         Dim t As Double = s.Signal
@@ -156,8 +155,7 @@ Public Partial Class SensorConfigPanel
         SyncLock Me
             ' The same lock is held by Paint and UpdateLabels, so a state flag and what is drawn
             ' for it cannot diverge mid-update.
-            x = Me.CreateGraphics
-            Using x
+            Using x As Graphics = Me.CreateGraphics
                 ' The field is updated together with the drawing so that Paint repaints the same
                 ' state after the control is invalidated.
                 If _Out1 <> s.Output Then ' Draw output 1 if on or off

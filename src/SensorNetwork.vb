@@ -361,7 +361,7 @@ Public Class SensorNetwork
                 ' Taken after the write and before the read, so it marks the moment the request
                 ' was sent. "/" yields a Double, so no ticks are lost before scaling. For example,
                 ' with a Frequency of 10,000,000 and 25,000,000 ticks, this gives 2,500,000 µs.
-                timestamp = TheStopwatch.ElapsedTicks / Stopwatch.Frequency * 1000000
+                timestamp = TheStopwatch.ElapsedTicks / Stopwatch.Frequency * BelterioSample.TimeStampPerSecond
                 ' http://bytes.com/topic/c-sharp/answers/150431-high-performance-timing-built-c-get-time-microseconds-1-10-usec-resolution#post588678
                 r_str = _Port.ReadLine()
             End SyncLock
