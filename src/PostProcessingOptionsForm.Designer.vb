@@ -26,7 +26,7 @@ Partial Class PostProcessingOptionsForm
         Me.Button2 = New System.Windows.Forms.Button
         Me.LENumericUpDown = New System.Windows.Forms.NumericUpDown
         Me.BlindNumericUpDown = New System.Windows.Forms.NumericUpDown
-        Me.CustomNumericUpDown = New System.Windows.Forms.NumericUpDown
+        Me.TENumericUpDown = New System.Windows.Forms.NumericUpDown
         Me.Label1 = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
         Me.Label3 = New System.Windows.Forms.Label
@@ -35,7 +35,7 @@ Partial Class PostProcessingOptionsForm
         Me.InvertCheckBox = New System.Windows.Forms.CheckBox
         CType(Me.LENumericUpDown, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.BlindNumericUpDown, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.CustomNumericUpDown, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.TENumericUpDown, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'OKButton
@@ -74,13 +74,13 @@ Partial Class PostProcessingOptionsForm
         Me.BlindNumericUpDown.Size = New System.Drawing.Size(120, 20)
         Me.BlindNumericUpDown.TabIndex = 9
         '
-        'CustomNumericUpDown
+        'TENumericUpDown
         '
-        Me.CustomNumericUpDown.Location = New System.Drawing.Point(344, 37)
-        Me.CustomNumericUpDown.Maximum = New Decimal(New Integer() {1500, 0, 0, 0})
-        Me.CustomNumericUpDown.Name = "CustomNumericUpDown"
-        Me.CustomNumericUpDown.Size = New System.Drawing.Size(120, 20)
-        Me.CustomNumericUpDown.TabIndex = 9
+        Me.TENumericUpDown.Location = New System.Drawing.Point(344, 37)
+        Me.TENumericUpDown.Maximum = New Decimal(New Integer() {1500, 0, 0, 0})
+        Me.TENumericUpDown.Name = "TENumericUpDown"
+        Me.TENumericUpDown.Size = New System.Drawing.Size(120, 20)
+        Me.TENumericUpDown.TabIndex = 9
         '
         'Label1
         '
@@ -150,7 +150,7 @@ Partial Class PostProcessingOptionsForm
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.CustomNumericUpDown)
+        Me.Controls.Add(Me.TENumericUpDown)
         Me.Controls.Add(Me.BlindNumericUpDown)
         Me.Controls.Add(Me.LENumericUpDown)
         Me.Controls.Add(Me.Button2)
@@ -159,7 +159,7 @@ Partial Class PostProcessingOptionsForm
         Me.Text = "Post-Processing Options"
         CType(Me.LENumericUpDown, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.BlindNumericUpDown, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.CustomNumericUpDown, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.TENumericUpDown, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -168,7 +168,7 @@ Partial Class PostProcessingOptionsForm
     Friend WithEvents Button2 As System.Windows.Forms.Button
     Friend WithEvents LENumericUpDown As System.Windows.Forms.NumericUpDown
     Friend WithEvents BlindNumericUpDown As System.Windows.Forms.NumericUpDown
-    Friend WithEvents CustomNumericUpDown As System.Windows.Forms.NumericUpDown
+    Friend WithEvents TENumericUpDown As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label

@@ -11,7 +11,7 @@ Public Class PostProcessingOptionsForm
         ' Value throws if a stored timer lies outside 0 to 1500.
         LENumericUpDown.Value = ss.LeadingEdgeTimer
         BlindNumericUpDown.Value = ss.BlindTimer
-        CustomNumericUpDown.Value = ss.TrailingEdgeTimer
+        TENumericUpDown.Value = ss.TrailingEdgeTimer
         ' Setting one combo fires the shared handler while the other still holds its old index;
         ' the second assignment writes the final pairing.
         Select Case ss.ConditioningOptions
@@ -68,7 +68,7 @@ Public Class PostProcessingOptionsForm
         ss.BlindTimer = CUShort(BlindNumericUpDown.Value)
     End Sub
 
-    Private Sub TENumericUpDown_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CustomNumericUpDown.ValueChanged
-        ss.TrailingEdgeTimer = CUShort(CustomNumericUpDown.Value)
+    Private Sub TENumericUpDown_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TENumericUpDown.ValueChanged
+        ss.TrailingEdgeTimer = CUShort(TENumericUpDown.Value)
     End Sub
 End Class
