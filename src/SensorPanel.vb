@@ -134,11 +134,10 @@ Partial Public Class SensorPanel
 
         ' Each product is rounded to the nearest Integer, halves to even: (10, 20, 30, 45) times
         ' 1.5 gives (15, 30, 45, 68).
-        Dim newrect As New Rectangle(rect.X * factor, _
-                                     rect.Y * factor, _
-                                     rect.Width * factor, _
-                                     rect.Height * factor)
-        Return newrect
+        Return New Rectangle(rect.X * factor, _
+                             rect.Y * factor, _
+                             rect.Width * factor, _
+                             rect.Height * factor)
 
     End Function
 
