@@ -221,7 +221,7 @@ Partial Public Class SensorPanel
             If i = _BarVal Then
                 ' Only the segment equal to _BarVal is filled, inset by one pixel. A value of 0 or
                 ' above 10 lights none.
-                g.FillRectangle(_BarValBrush, _BarRect.Left + 1, _BarRect.Bottom - y + 1, _BarRect.Width - 2, CInt(_BarRect.Height / 10) - 2)
+                FillBarSegment(g, _BarValBrush, i)
             End If
         Next
 
@@ -266,6 +266,16 @@ Partial Public Class SensorPanel
 
 #Region " Sample Parsing "
 
+    ''' <summary>
+    ''' Fills segment 1 (bottom) to 10 (top) of the bargraph, inset by one pixel; Paint and
+    ''' DisplaySample both draw through here, so an erase covers what was drawn. A value of 0 or
+    ''' above 10 has no segment.
+    ''' </summary>
+    Private Sub FillBarSegment(ByVal g As Graphics, ByVal b As Brush, ByVal segment As Integer)
+        If segment < 1 OrElse segment > 10 Then Return
+        g.FillRectangle(b, _BarRect.Left + 1, _BarRect.Bottom - CInt(_BarRect.Height / 10 * segment) + 1, _BarRect.Width - 2, CInt(_BarRect.Height / 10) - 2)
+    End Sub
+
     Private Delegate Sub DisplaySampleDelegate(ByVal s As BelterioSample)
     ''' <summary>
     ''' Draws only what changed, straight onto the control, so it must run on the UI thread. The
@@ -278,16 +288,15 @@ Partial Public Class SensorPanel
             ' Bargraph
             If _BarVal <> s.Bargraph Then
 
-                ' Delete Value. As in Paint, a value of 0 or above 10 has no segment.
-                If _BarVal >= 1 And _BarVal <= 10 Then g.FillRectangle(_BarBrush, _BarRect.Left + 1, _BarRect.Bottom - CInt(_BarRect.Height / 10 * _BarVal) + 1, _BarRect.Width - 2, CInt(_BarRect.Height / 10) - 2)
+                ' Delete Value
+                FillBarSegment(g, _BarBrush, _BarVal)
 
                 ' The old segment is erased before this assignment because the erase uses the
-                ' previous value. It uses the same rounding as Paint, so it covers the same
-                ' pixels.
+                ' previous value.
                 _BarVal = s.Bargraph
 
                 ' Draw New Value
-                If _BarVal >= 1 And _BarVal <= 10 Then g.FillRectangle(_BarValBrush, _BarRect.Left + 1, _BarRect.Bottom - CInt(_BarRect.Height / 10 * _BarVal) + 1, _BarRect.Width - 2, CInt(_BarRect.Height / 10) - 2)
+                FillBarSegment(g, _BarValBrush, _BarVal)
 
             End If
 
