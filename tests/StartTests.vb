@@ -9,6 +9,7 @@ Public Class StartTests
                    Dim settings = Global.AlraZo.My.MySettings.Default
                    settings.AutoConnect = False
                    settings.DefaultGraphDuration = 3
+                   settings.Save()
                    Dim f As MainForm = Global.AlraZo.My.MyProject.Forms.MainForm
                    f.Show()
                    Try
@@ -23,6 +24,7 @@ Public Class StartTests
                    Finally
                        f.Close()
                        settings.DefaultGraphDuration = 5
+                       settings.Save()
                    End Try
                End Sub)
     End Sub
